@@ -253,7 +253,7 @@ Public Class Broadway
                         End Select
 
                         oBrush.Color = Me.ElementBackgroundColor
-                        oRectangle.X = CInt((iCharactorLine * (Me.ElementWidth + (Me.ElementBorderWidth * 2))) + ((Me.ElementBorderWidth * 2) + Me.ElementWidth) * 5 * iCharactorCounter + Me.ElementBorderWidth + IIf(iCharactorCounter = 0, 0, Me.WidthBetweenCharactors * iCharactorCounter) + (Me.BorderWidth + 1))
+                        oRectangle.X = CInt((iCharactorLine * (Me.ElementWidth + (Me.ElementBorderWidth * 2))) + ((Me.ElementBorderWidth * 2) + Me.ElementWidth) * 5 * iCharactorCounter + Me.ElementBorderWidth + IIf(iCharactorCounter = 0, 0, Me.WidthBetweenCharactors * iCharactorCounter) + (Me.BorderWidth + Me.ElementBorderWidth))
                         ' The light sits ElementBorderHeight * 2 + BorderWidth - 1 below the top
                         ' of its row. With the defaults, row 0 is at 2 + 0 - 1 = 1 and row 3 is at
                         ' 3 * 6 + 1 = 19. Each row pitch is ElementHeight + 2 *
@@ -589,7 +589,7 @@ Public Class Broadway
             ' The control may only be redrawn on the thread that created it, so Refresh is
             ' marshalled through Invoke.
             If InvokeRequired Then
-                oRefreshMe = New RefreshMeDelegate(AddressOf Refresh)
+                oRefreshMe = New RefreshMeDelegate(AddressOf RefreshMe)
                 Invoke(oRefreshMe)
             End If
         Catch ex As Exception
