@@ -7,14 +7,13 @@ Module Program
     Sub Main(ByVal args() As String)
         Dim oForm As New Form
         Dim oBroadway As New Broadway.Broadway
-        Dim iLight As Integer
 
         oBroadway.CharactorCount = 12
         oBroadway.Value = If(args.Length > 0, args(0), "HELLO WORLD")
         oBroadway.Dock = DockStyle.Fill
-        ' Each light is ElementWidth plus a border on each side, and a cell is 5 lights by 7.
-        iLight = oBroadway.ElementWidth + (oBroadway.ElementBorderWidth * 2)
-        oForm.ClientSize = New Size(iLight * 5 * oBroadway.CharactorCount + oBroadway.ElementBorderWidth, iLight * 7)
+        ' A light is its size plus a border on each side, and a cell is 5 lights by 7.
+        oForm.ClientSize = New Size((oBroadway.ElementWidth + (oBroadway.ElementBorderWidth * 2)) * 5 * oBroadway.CharactorCount + oBroadway.ElementBorderWidth, _
+                                    (oBroadway.ElementHeight + (oBroadway.ElementBorderHeight * 2)) * 7)
         oForm.Text = "Broadway"
         oForm.Controls.Add(oBroadway)
         Application.Run(oForm)
