@@ -254,11 +254,10 @@ Public Class Broadway
 
                         oBrush.Color = Me.ElementBackgroundColor
                         oRectangle.X = CInt((iCharactorLine * (Me.ElementWidth + (Me.ElementBorderWidth * 2))) + ((Me.ElementBorderWidth * 2) + Me.ElementWidth) * 5 * iCharactorCounter + Me.ElementBorderWidth + IIf(iCharactorCounter = 0, 0, Me.WidthBetweenCharactors * iCharactorCounter) + (Me.BorderWidth + Me.ElementBorderWidth))
-                        ' The light sits ElementBorderHeight * 2 + BorderWidth - 1 below the top
-                        ' of its row. With the defaults, row 0 is at 2 + 0 - 1 = 1 and row 3 is at
-                        ' 3 * 6 + 1 = 19. Each row pitch is ElementHeight + 2 *
-                        ' ElementBorderHeight.
-                        oRectangle.Y = CInt(iRow * (Me.ElementHeight + (Me.ElementBorderHeight * 2)) + (Me.ElementBorderHeight * 2) + (Me.BorderWidth - 1))
+                        ' The light sits ElementBorderHeight + BorderWidth below the top of its
+                        ' row. With the defaults, row 0 is at 1 + 0 = 1 and row 3 is at 3 * 6 + 1
+                        ' = 19. Each row pitch is ElementHeight + 2 * ElementBorderHeight.
+                        oRectangle.Y = CInt(iRow * (Me.ElementHeight + (Me.ElementBorderHeight * 2)) + Me.ElementBorderHeight + Me.BorderWidth)
                         oRectangle.Width = CInt(Me.ElementWidth)
                         oRectangle.Height = CInt(Me.ElementHeight)
                         Select Case Me.ElementShape
@@ -329,7 +328,7 @@ Public Class Broadway
 
                                         oBrush.Color = Me.ElementForegroundColor
                                         oRectangle.X = CInt(sStartX + Me.ElementBorderWidth)
-                                        oRectangle.Y = CInt(iRow * (Me.ElementHeight + (Me.ElementBorderHeight * 2)) + (Me.ElementBorderHeight * 2) + (Me.BorderWidth - 1))
+                                        oRectangle.Y = CInt(iRow * (Me.ElementHeight + (Me.ElementBorderHeight * 2)) + Me.ElementBorderHeight + Me.BorderWidth)
                                         oRectangle.Width = (Me.ElementWidth)
                                         oRectangle.Height = (Me.ElementHeight)
                                         Select Case Me.ElementShape
@@ -354,10 +353,10 @@ Public Class Broadway
             oBrush.Dispose()
             oBrush = Nothing
 
-            ' Each paint with scrolling on starts a thread. The thread waits ScrollInterval, moves
-            ' one cell and repaints, and that repaint starts the next thread, which keeps the
-            ' banner moving.
-            If ScrollBanner Then
+            ' A paint with scrolling on starts a thread unless one is already waiting. The thread
+            ' waits ScrollInterval, moves one cell and repaints, and that repaint starts the next
+            ' thread, which keeps the banner moving.
+            If ScrollBanner AndAlso (mthrScroll Is Nothing OrElse Not mthrScroll.IsAlive) Then
                 mthrScroll = New Thread(AddressOf ScrollCountdown)
                 mthrScroll.Start()
             End If
@@ -601,6 +600,8 @@ Public Class Broadway
 
     Private Sub RefreshMe()
         Try
+            ' Runs for the scroll thread, whose step is done, so this repaint starts the next one.
+            mthrScroll = Nothing
             Me.Refresh()
         Catch ex As Exception
             LogException(ex)

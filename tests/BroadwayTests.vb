@@ -53,6 +53,15 @@ Public Class BroadwayTests
             Assert.True(WaitForScreen(oBroadway, 1, 0))
             Assert.True(WaitForScreen(oBroadway, 0, 1))
             Assert.True(WaitForScreen(oBroadway, 1, 0))
+            ' A repaint of another cause, half a step in, starts no second scroll: from position
+            ' 1 back to 0 still takes two whole steps.
+            oBroadway.ScrollInterval = 1000
+            Assert.True(WaitForScreen(oBroadway, 0, 1))
+            Dim dtStep As DateTime = Now
+            Threading.Thread.Sleep(500)
+            oBroadway.Refresh()
+            Assert.True(WaitForScreen(oBroadway, 1, 0))
+            Assert.True(Now >= dtStep.AddMilliseconds(1750))
         Finally
             oForm.Close()
         End Try
@@ -71,8 +80,8 @@ Public Class BroadwayTests
     <Fact()> _
     Public Sub StyleLights()
         ' A light is 4 + 2 * 3 pixels wide and 6 + 2 * 2 high. Cell c, column k starts at x = 3 +
-        ' 5 + 60 * c + 10 * k, its light 3 pixels in; row r starts at y = 5 + 10 * r, its light
-        ' at 10 * r + 2 * 2 + 5 - 1, 3 pixels in. Each point below is 5 pixels into its cell.
+        ' 5 + 60 * c + 10 * k, row r at y = 5 + 10 * r, its light 3 pixels in and 2 down. Each
+        ' point below is 5 pixels into its cell.
         Dim oBroadway As Broadway.Broadway = NewBroadway("TT", 2)
         Dim oBitmap As Bitmap
         oBroadway.ElementShape = Broadway.Broadway.BroadwayElementShape.Square
@@ -176,7 +185,7 @@ Public Class BroadwayTests
         Return oForm
     End Function
 
-    ' The screen is read, not painted again: every paint with scrolling on starts a scroll thread.
+    ' The screen is read, not painted again: it shows what the scroll thread painted last.
     Private Function ReadScreen(ByVal oBroadway As Broadway.Broadway) As Bitmap
         Dim oBitmap As New Bitmap(oBroadway.Width, oBroadway.Height)
         Using oGraphics As Graphics = Graphics.FromImage(oBitmap)
