@@ -31,7 +31,6 @@ Public Class Broadway
 #End Region
 
     Private mthrScroll As Thread
-    Private mdltRefresh As RefreshMeDelegate
 
     Public Sub New()
         InitializeComponent()
@@ -258,8 +257,8 @@ Public Class Broadway
                         ' row. With the defaults, row 0 is at 1 + 0 = 1 and row 3 is at 3 * 6 + 1
                         ' = 19. Each row pitch is ElementHeight + 2 * ElementBorderHeight.
                         oRectangle.Y = CInt(iRow * (Me.ElementHeight + (Me.ElementBorderHeight * 2)) + Me.ElementBorderHeight + Me.BorderWidth)
-                        oRectangle.Width = CInt(Me.ElementWidth)
-                        oRectangle.Height = CInt(Me.ElementHeight)
+                        oRectangle.Width = Me.ElementWidth
+                        oRectangle.Height = Me.ElementHeight
                         Select Case Me.ElementShape
                             Case BroadwayElementShape.Round
                                 e.Graphics.FillEllipse(oBrush, oRectangle)
@@ -329,8 +328,8 @@ Public Class Broadway
                                         oBrush.Color = Me.ElementForegroundColor
                                         oRectangle.X = CInt(sStartX + Me.ElementBorderWidth)
                                         oRectangle.Y = CInt(iRow * (Me.ElementHeight + (Me.ElementBorderHeight * 2)) + Me.ElementBorderHeight + Me.BorderWidth)
-                                        oRectangle.Width = (Me.ElementWidth)
-                                        oRectangle.Height = (Me.ElementHeight)
+                                        oRectangle.Width = Me.ElementWidth
+                                        oRectangle.Height = Me.ElementHeight
                                         Select Case Me.ElementShape
                                             Case BroadwayElementShape.Round
                                                 e.Graphics.FillEllipse(oBrush, oRectangle)
@@ -577,7 +576,6 @@ Public Class Broadway
 
     Private Sub ScrollCountdown()
         Try
-            Dim oRefreshMe As RefreshMeDelegate
             ' Runs on the worker thread. The sleep is the delay between scroll steps, in
             ' milliseconds.
             Thread.Sleep(Me.ScrollInterval)
@@ -588,8 +586,7 @@ Public Class Broadway
             ' The control may only be redrawn on the thread that created it, so Refresh is
             ' marshalled through Invoke.
             If InvokeRequired Then
-                oRefreshMe = New RefreshMeDelegate(AddressOf RefreshMe)
-                Invoke(oRefreshMe)
+                Invoke(New RefreshMeDelegate(AddressOf RefreshMe))
             End If
         Catch ex As Exception
             LogException(ex)
@@ -620,7 +617,6 @@ Module LogExFile
 
             Dim sErrorMsg As String
             Dim sAppName As String
-            Dim sTmp As String
             Dim sProcName As String
             Dim iLineNum As String
             Dim stkTrace As System.Diagnostics.StackTrace
@@ -636,8 +632,6 @@ Module LogExFile
             'Get the application name
             sAppName = My.Application.Info.ProductName
 
-            ' Handle any bogus names
-            sTmp = ""
             ' These start empty so the message still formats when the stack has no usable frames
             ' or no symbol file is present.
             sProcName = ""
@@ -671,15 +665,13 @@ Module LogExFile
             ' Format an output string
             sErrorMsg = sErrorMsg & ".  Source: " & sProcName & ".  Line: " & iLineNum
 
-            sTmp = sErrorMsg
-
             ' Append mode adds to an existing file or creates a new one.
             sStr = New System.IO.StreamWriter(sExeName, True)
 
             With sStr
                 .WriteLine("App: " & sAppName)
                 .WriteLine("Date: " & Now)
-                .WriteLine("Info: " & sTmp)
+                .WriteLine("Info: " & sErrorMsg)
                 .WriteLine("----------------------------------------" & vbCrLf)
                 .Close()
                 .Dispose()
