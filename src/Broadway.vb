@@ -17,7 +17,7 @@ Public Class Broadway
     Private miElementWidth As Short = 4
     Private miElementHeight As Short = 4
     Private miElementBorderWidth As Short = 1
-    Private miElementBorderHight As Short = 1
+    Private miElementBorderHeight As Short = 1
     Private miWidthBetweenCharactors As Single = 0
     Private mbForceUppercase As Boolean = False
     ''' <summary>
@@ -117,10 +117,10 @@ Public Class Broadway
     End Property
     Public Property ElementBorderHeight() As Short
         Get
-            Return miElementBorderHight
+            Return miElementBorderHeight
         End Get
         Set(ByVal Value As Short)
-            miElementBorderHight = Value
+            miElementBorderHeight = Value
             Me.Refresh()
         End Set
     End Property
@@ -213,8 +213,8 @@ Public Class Broadway
 
     Private Sub Broadway_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Try
-            Dim iCharactorCounter As Short, iCharactorLine As Single
-            Dim iRow, iMiddle As Single
+            Dim iCharactorCounter As Short, iColumn As Single
+            Dim iRow, iRowTop As Single
             Dim sStartX, sValue As String
             Dim oBrush As New SolidBrush(Me.ElementBackgroundColor)
             ' One rectangle and one brush are reused for every light. Their position, size and
@@ -228,20 +228,20 @@ Public Class Broadway
 
             '#### Create Background of the Empty Lights ##########
             For iCharactorCounter = 0 To Me.CharactorCount - 1
-                iMiddle = Me.BorderWidth
+                iRowTop = Me.BorderWidth
                 For iRow = 0 To 6
                     ' This is the left edge of character i's first light. Each light is
                     ' ElementWidth + 2 * ElementBorderWidth wide and a character is 5 lights wide.
                     ' With the defaults (4, 1, gap 0, border 0), character 2 starts at 1 + 6 * 5 *
                     ' 2 = 61. The gap is added i times, so the gaps add up from left to right.
                     sStartX = Me.ElementBorderWidth + (Me.ElementWidth + (Me.ElementBorderWidth * 2)) * 5 * iCharactorCounter + IIf(iCharactorCounter = 0, 0, Me.WidthBetweenCharactors * iCharactorCounter) + Me.BorderWidth
-                    For iCharactorLine = 0 To 4
+                    For iColumn = 0 To 4
                         ' Each light is drawn twice: first the full cell in the border colour,
                         ' then the smaller light inside it. Reversing the order would hide the
                         ' light.
                         oBrush.Color = Me.ElementBorderColor
                         oRectangle.X = sStartX
-                        oRectangle.Y = CInt(iMiddle)
+                        oRectangle.Y = CInt(iRowTop)
                         oRectangle.Width = Me.ElementWidth + (Me.ElementBorderWidth * 2)
                         oRectangle.Height = Me.ElementHeight + (Me.ElementBorderHeight * 2)
                         Select Case Me.ElementShape
@@ -252,7 +252,7 @@ Public Class Broadway
                         End Select
 
                         oBrush.Color = Me.ElementBackgroundColor
-                        oRectangle.X = CInt((iCharactorLine * (Me.ElementWidth + (Me.ElementBorderWidth * 2))) + ((Me.ElementBorderWidth * 2) + Me.ElementWidth) * 5 * iCharactorCounter + Me.ElementBorderWidth + IIf(iCharactorCounter = 0, 0, Me.WidthBetweenCharactors * iCharactorCounter) + (Me.BorderWidth + Me.ElementBorderWidth))
+                        oRectangle.X = CInt((iColumn * (Me.ElementWidth + (Me.ElementBorderWidth * 2))) + ((Me.ElementBorderWidth * 2) + Me.ElementWidth) * 5 * iCharactorCounter + Me.ElementBorderWidth + IIf(iCharactorCounter = 0, 0, Me.WidthBetweenCharactors * iCharactorCounter) + (Me.BorderWidth + Me.ElementBorderWidth))
                         ' The light sits ElementBorderHeight + BorderWidth below the top of its
                         ' row. With the defaults, row 0 is at 1 + 0 = 1 and row 3 is at 3 * 6 + 1
                         ' = 19. Each row pitch is ElementHeight + 2 * ElementBorderHeight.
@@ -267,7 +267,7 @@ Public Class Broadway
                         End Select
                         sStartX += Me.ElementWidth + (Me.ElementBorderWidth * 2)
                     Next
-                    iMiddle += Me.ElementHeight + (Me.ElementBorderHeight * 2)
+                    iRowTop += Me.ElementHeight + (Me.ElementBorderHeight * 2)
                 Next
             Next
 
@@ -289,11 +289,11 @@ Public Class Broadway
             ' padding alone never passes this test.
             If sValue.Trim.Length > 0 Then
                 Dim sLightCurrentlyLitPosition As String = ""
-                Dim fLineCount As Single = 0
+                Dim fLightIndex As Single = 0
                 Dim cCurrentChar As Char
                 oBrush.Color = Me.ElementForegroundColor
                 For iCharactorCounter = 0 To Me.CharactorCount - 1
-                    fLineCount = 0
+                    fLightIndex = 0
                     ' Cells past the end of the text stay unlit. This happens whenever the text is
                     ' shorter than CharactorCount without scrolling, or after Value has been
                     ' shortened.
@@ -303,19 +303,19 @@ Public Class Broadway
                         ' like a space.
                         sLightCurrentlyLitPosition = Me.GetElementData(cCurrentChar)
                         If sLightCurrentlyLitPosition.Trim.Length > 0 Then
-                            iMiddle = Me.BorderWidth
+                            iRowTop = Me.BorderWidth
                             For iRow = 0 To 6
                                 sStartX = Me.ElementBorderWidth + (Me.ElementWidth + (Me.ElementBorderWidth * 2)) * 5 * iCharactorCounter + IIf(iCharactorCounter = 0, 0, Me.WidthBetweenCharactors * iCharactorCounter) + Me.BorderWidth
-                                For iCharactorLine = 0 To 4
-                                    ' fLineCount counts lights 0 to 34 row by row, so light = row
+                                For iColumn = 0 To 4
+                                    ' fLightIndex counts lights 0 to 34 row by row, so light = row
                                     ' * 5 + column. The search includes the leading space and
                                     ' trailing comma, so " 2," does not match inside " 12,". The
                                     ' double spaces in some table entries still match, because the
                                     ' space before the number is present.
-                                    If sLightCurrentlyLitPosition.IndexOf(" " & fLineCount.ToString & ",") > -1 Then
+                                    If sLightCurrentlyLitPosition.IndexOf(" " & fLightIndex.ToString & ",") > -1 Then
                                         oBrush.Color = Me.ElementBorderColor
                                         oRectangle.X = CInt(sStartX)
-                                        oRectangle.Y = CInt(iMiddle)
+                                        oRectangle.Y = CInt(iRowTop)
                                         oRectangle.Width = Me.ElementWidth + (Me.ElementBorderWidth * 2)
                                         oRectangle.Height = Me.ElementHeight + (Me.ElementBorderHeight * 2)
                                         Select Case Me.ElementShape
@@ -340,10 +340,10 @@ Public Class Broadway
                                     ' This counts every light, lit or not. Moving it inside the If
                                     ' would shift the index for every light after the first unlit
                                     ' one.
-                                    fLineCount += 1
+                                    fLightIndex += 1
                                     sStartX += Me.ElementWidth + (Me.ElementBorderWidth * 2)
                                 Next
-                                iMiddle += Me.ElementHeight + (Me.ElementBorderHeight * 2)
+                                iRowTop += Me.ElementHeight + (Me.ElementBorderHeight * 2)
                             Next
                         End If
                     End If
@@ -618,13 +618,13 @@ Module LogExFile
             Dim sErrorMsg As String
             Dim sAppName As String
             Dim sProcName As String
-            Dim iLineNum As String
+            Dim sLineNum As String
             Dim stkTrace As System.Diagnostics.StackTrace
             Dim stkFrame As System.Diagnostics.StackFrame
             Dim mthdInfo As System.Reflection.MemberInfo
-            Dim sStr As System.IO.StreamWriter
+            Dim oLogWriter As System.IO.StreamWriter
             Dim iFrame As Short
-            Dim sExeName As String
+            Dim sLogFileName As String
 
             'Pick up the original error text
             sErrorMsg = exc.Message & ".  Date: " & Now.ToString()
@@ -635,14 +635,14 @@ Module LogExFile
             ' These start empty so the message still formats when the stack has no usable frames
             ' or no symbol file is present.
             sProcName = ""
-            iLineNum = ""
+            sLineNum = ""
 
             ' Create a stack trace from the exception,
             ' with source line information
             stkTrace = New System.Diagnostics.StackTrace(exc, True)
 
             'Build the name of the log file
-            sExeName = Application.ExecutablePath & Application.ProductName & "ExceptionLog.txt"
+            sLogFileName = Application.ExecutablePath & Application.ProductName & "ExceptionLog.txt"
 
             Dim sVersion As String = FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).ProductVersion
 
@@ -659,16 +659,16 @@ Module LogExFile
                 If iFrame > 0 Then sProcName = mthdInfo.DeclaringType.Name & "." & mthdInfo.Name
 
                 'If this property is set then we can read the line number
-                If Not stkFrame.GetFileName() = "" Then iLineNum = stkFrame.GetFileLineNumber()
+                If Not stkFrame.GetFileName() = "" Then sLineNum = stkFrame.GetFileLineNumber()
             Next
 
             ' Format an output string
-            sErrorMsg = sErrorMsg & ".  Source: " & sProcName & ".  Line: " & iLineNum
+            sErrorMsg = sErrorMsg & ".  Source: " & sProcName & ".  Line: " & sLineNum
 
             ' Append mode adds to an existing file or creates a new one.
-            sStr = New System.IO.StreamWriter(sExeName, True)
+            oLogWriter = New System.IO.StreamWriter(sLogFileName, True)
 
-            With sStr
+            With oLogWriter
                 .WriteLine("App: " & sAppName)
                 .WriteLine("Date: " & Now)
                 .WriteLine("Info: " & sErrorMsg)
@@ -677,7 +677,7 @@ Module LogExFile
                 .Dispose()
             End With
 
-            sStr = Nothing
+            oLogWriter = Nothing
         Catch ex As Exception
 
         End Try
