@@ -252,11 +252,11 @@ Public Class Broadway
                         End Select
 
                         oBrush.Color = Me.ElementBackgroundColor
-                        oRectangle.X = CInt((iColumn * (Me.ElementWidth + (Me.ElementBorderWidth * 2))) + ((Me.ElementBorderWidth * 2) + Me.ElementWidth) * 5 * iCharactorCounter + Me.ElementBorderWidth + IIf(iCharactorCounter = 0, 0, Me.WidthBetweenCharactors * iCharactorCounter) + (Me.BorderWidth + Me.ElementBorderWidth))
-                        ' The light sits ElementBorderHeight + BorderWidth below the top of its
-                        ' row. With the defaults, row 0 is at 1 + 0 = 1 and row 3 is at 3 * 6 + 1
-                        ' = 19. Each row pitch is ElementHeight + 2 * ElementBorderHeight.
-                        oRectangle.Y = CInt(iRow * (Me.ElementHeight + (Me.ElementBorderHeight * 2)) + Me.ElementBorderHeight + Me.BorderWidth)
+                        ' The light sits ElementBorderWidth in from the left of its cell and
+                        ' ElementBorderHeight below its top. With the defaults, row 0 is at 0 + 1
+                        ' = 1 and row 3 is at 3 * 6 + 1 = 19.
+                        oRectangle.X = CInt(sStartX + Me.ElementBorderWidth)
+                        oRectangle.Y = CInt(iRowTop + Me.ElementBorderHeight)
                         oRectangle.Width = Me.ElementWidth
                         oRectangle.Height = Me.ElementHeight
                         Select Case Me.ElementShape
@@ -327,7 +327,7 @@ Public Class Broadway
 
                                         oBrush.Color = Me.ElementForegroundColor
                                         oRectangle.X = CInt(sStartX + Me.ElementBorderWidth)
-                                        oRectangle.Y = CInt(iRow * (Me.ElementHeight + (Me.ElementBorderHeight * 2)) + Me.ElementBorderHeight + Me.BorderWidth)
+                                        oRectangle.Y = CInt(iRowTop + Me.ElementBorderHeight)
                                         oRectangle.Width = Me.ElementWidth
                                         oRectangle.Height = Me.ElementHeight
                                         Select Case Me.ElementShape
